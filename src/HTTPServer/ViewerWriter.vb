@@ -39,8 +39,7 @@ Namespace HTTPServer
         Public Function Write(context As ServerContext, Optional ByVal ViewerFilePath As System.IO.FileInfo = Nothing) As Boolean
             Dim Mobile As Boolean = False
             Dim S = context.Req.UserAgent.ToLower
-            ' The agent is lowercased but the entries are not, so only lowercase entries can
-            ' match.
+            ' The agent is lowercased; Server.Run lowercases the entries.
             For Each t As String In Server.MobileUserAgents
                 Dim index = S.IndexOf(t)
                 If index <> -1 Then Mobile = True : Exit For

@@ -1,0 +1,118 @@
+''' <summary>
+''' The tray program and its settings windows (jobs 1 to 6).
+''' </summary>
+Public Class FormsTests
+  Inherits TestBase
+
+  <Fact>
+  Public Sub StartWithoutConfigOpensSettingsAndLeavesServerStopped()
+    Dim main As New Main()
+    Assert.Single(Application.OpenForms.OfType(Of frmConfig))
+    Assert.EndsWith("停止中", main.nIcon.Text)
+    main.ExitThread()
+  End Sub
+
+  <Fact>
+  Public Sub StartWithRunningSavedStartsServerAndExitStopsIt()
+    Dim config As Conf.Configuration = NewConfig(MakeDir("Music", "a.mp3"))
+    config.Running = True
+    Conf.Configuration.Save(config)
+    Dim main As New Main()
+    WaitListening()
+    Assert.Contains("/Music/a.mp3", Body("/Music/"))
+    Assert.EndsWith("稼働中", main.nIcon.Text)
+    main.ExitThread()
+    Assert.ThrowsAny(Of Exception)(Function() Request("/"))
+  End Sub
+
+  <Fact>
+  Public Sub StartAndStopButtonsRunServerAndSaveRunning()
+    Conf.Configuration.Save(NewConfig(MakeDir("Music", "a.mp3")))
+    Server = New Server
+    Dim frm As New frmConfig(Server)
+    frm.Show()
+    Assert.Equal("停止しています", ServerStatus(frm))
+    frm.btnServerStart.PerformClick()
+    WaitListening()
+    Assert.Equal("a.mp3", Body("/Music/a.mp3"))
+    Assert.True(Conf.Configuration.Load.Running)
+    Assert.Equal("稼働中です", ServerStatus(frm))
+    frm.btnServerStop.PerformClick()
+    Assert.False(Conf.Configuration.Load.Running)
+    Assert.Equal("停止しています", ServerStatus(frm))
+  End Sub
+
+  ''' <summary>Lets the window's one-second timer tick.</summary>
+  Private Function ServerStatus(ByVal frm As frmConfig) As String
+    For i As Integer = 1 To 12
+      Application.DoEvents()
+      Threading.Thread.Sleep(100)
+    Next
+    Return frm.txtServerStatus.Text
+  End Function
+
+  <Fact>
+  Public Sub SettingsWindowSavesLinksLibrariesAndUsersOnlyWhenChanged()
+    Dim outer As String = MakeDir("Music"), inner As String = MakeDir("Music/Live")
+    Conf.Configuration.Save(New Conf.Configuration With {.HomeLinks = {New CPath(outer), New CPath(inner)}})
+    Dim frm As New frmConfig(New Server)
+    File.Delete(Conf.Configuration.SavePath)
+    frm.Show()
+    frm.Close()
+    Assert.False(File.Exists(Conf.Configuration.SavePath))
+
+    Conf.Configuration.Save(New Conf.Configuration With {.HomeLinks = {New CPath(outer), New CPath(inner)}})
+    frm = New frmConfig(New Server)
+    frm.Show()
+    frm.chkBasicAuthentication.Checked = True
+    CType(frm.viewUsers.DataSource, DataTable).Rows.Add("bob", "pw")
+    frm.Close()
+    Dim saved As Conf.Configuration = Conf.Configuration.Load
+    Assert.Equal({outer, outer}, saved.HomeLinks.Select(Function(p) p.RootFolderPath))
+    Assert.Equal({Nothing, Path.DirectorySeparatorChar & "Live"}, saved.HomeLinks.Select(Function(p) p.SubPath))
+    Assert.Equal({outer}, saved.Libraries.Select(Function(l) l.FolderPath))
+    Assert.Equal(RestrictionTypes.AllUsers, saved.Libraries(0).RestrictionType)
+    Assert.Equal("bob", saved.Users.Single.ID)
+    Assert.True(saved.EnableBasicAuthentication)
+  End Sub
+
+  <Fact>
+  Public Sub DetailDialogWritesChangedFieldsBackToConfig()
+    Dim config As New Conf.Configuration
+    Dim frm As New frmConfigDetail(config)
+    frm.Show()
+    frm.txtPort.Text = "8123"
+    frm.numNewFiles_Expires_Day.Value = 2
+    CType(frm.CT_viewContentTypes.DataSource, DataTable).Rows.Add("ogg", "audio/ogg")
+    CType(frm.viewer_lstFolders.Items(0), frmConfigDetail.viewer_Setting).txtPath = "/v/page.vhtml"
+    frm.Close()
+    Assert.Equal(8123, config.Port)
+    Assert.Equal(TimeSpan.TicksPerDay * 2, config.NewFiles_Expires)
+    Assert.Contains(config.ContentTypes, Function(c) c.Extension = "ogg" AndAlso c.Type = "audio/ogg")
+    Assert.Equal("/v/page.vhtml", config.Viewers.Single.ViewerPath)
+  End Sub
+
+  <Fact>
+  Public Sub DetailButtonIsDisabledOnceExpired()
+    Conf.Configuration.Save(New Conf.Configuration With {.Exp = Date.Now.AddDays(-1).Ticks})
+    Dim frm As New frmConfig(New Server)
+    frm.Show()
+    Assert.False(frm.btnShowDetail.Enabled)
+  End Sub
+
+  <Fact>
+  Public Sub StandardFileTypesWindowListsRegistryTypes()
+    Dim frm As New frmConfigRegistryContentType
+    frm.Show()
+    Assert.Contains(frm.lvContentType.Items.Cast(Of ListViewItem), Function(i) i.Text = "vfstest" AndAlso i.SubItems(1).Text = "application/x-vfstest")
+  End Sub
+
+  <Fact>
+  Public Sub ViewButtonShowsDefaultViewer()
+    Dim frm As New frmConfigDetail(New Conf.Configuration)
+    frm.Show()
+    frm.TabControl1.SelectedTab = frm.TabPage4
+    frm.viewer_btnView.PerformClick()
+    Assert.Contains("<!--FILES_START-->", Application.OpenForms.OfType(Of frmEditor).Single.txtMain.Text)
+  End Sub
+End Class
