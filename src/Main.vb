@@ -106,6 +106,8 @@ Public Class Main
 
   Private Sub tsiExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsiExit.Click
     Application.Exit()
+    ' Raises ThreadExit, which stops the server and saves its pending new files.
+    ExitThread()
   End Sub
 
   Private Sub nIcon_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles nIcon.MouseDoubleClick

@@ -13,16 +13,19 @@ Public Class FormsTests
   End Sub
 
   <Fact>
-  Public Sub StartWithRunningSavedStartsServerAndExitStopsIt()
-    Dim config As Conf.Configuration = NewConfig(MakeDir("Music", "a.mp3"))
+  Public Sub StartWithRunningSavedStartsServerAndExitSavesNewFiles()
+    Dim music As String = MakeDir("Music")
+    Dim config As Conf.Configuration = NewConfig(music)
     config.Running = True
     Conf.Configuration.Save(config)
     Dim main As New Main()
     WaitListening()
-    Assert.Contains("/Music/a.mp3", Body("/Music/"))
     Assert.EndsWith("稼働中", main.nIcon.Text)
-    main.ExitThread()
+    File.WriteAllText(Path.Combine(music, "a.mp3"), "a")
+    WaitFor("/", "a.mp3")
+    main.tsiExit.PerformClick()
     Assert.ThrowsAny(Of Exception)(Function() Request("/"))
+    Assert.Contains(Path.Combine(music, "a.mp3") & "|", File.ReadAllText(Directory.GetFiles(Application.StartupPath, "NewFiles_*.txt").Single))
   End Sub
 
   <Fact>
