@@ -60,26 +60,25 @@ Partial Public Class Server
     listener.Prefixes.Add("http://+:" & Config.Port & "/")
     listener.AuthenticationSchemeSelectorDelegate = AddressOf GetAuthenticationSchemes
     Me.Listener = listener
-    Using slots As New Threading.Semaphore(LISTENER_MAX_COUNT, LISTENER_MAX_COUNT)
-      Try
-        listener.Start()
-        Do
-          slots.WaitOne()
-          Dim context As HttpListenerContext = listener.GetContext()
-          Threading.ThreadPool.QueueUserWorkItem(Sub()
-                                                    Response(context)
-                                                    slots.Release()
-                                                  End Sub)
-        Loop
-      Catch ex As Exception
-        ' The listener was stopped, or could not start.
-      End Try
-    End Using
+    Dim slots As New Threading.Semaphore(LISTENER_MAX_COUNT, LISTENER_MAX_COUNT)
+    Try
+      listener.Start()
+      Do
+        slots.WaitOne()
+        Dim context As HttpListenerContext = listener.GetContext()
+        Threading.ThreadPool.QueueUserWorkItem(Sub()
+                                                  Response(context)
+                                                  slots.Release()
+                                                End Sub)
+      Loop
+    Catch ex As Exception
+      ' The listener was stopped, or could not start.
+    End Try
   End Sub
   '応答
   Protected Sub Response(ByVal listenerContext As HttpListenerContext)
-    Dim context As New ServerContext(Me, listenerContext)
     Try
+      Dim context As New ServerContext(Me, listenerContext)
       Dim rawUrl As String = HttpUtility.UrlDecode(context.Req.RawUrl)
       Dim query As String = ""
       Dim firstIndex As Integer = rawUrl.IndexOf("?"c)
@@ -98,8 +97,8 @@ Partial Public Class Server
       End If
       '許可キー
       Dim instanceKeyPath As String = ""
-      If rawUrl.StartsWith("/i/") AndAlso rawUrl.IndexOf("/"c, 3) <> -1 Then
-        Dim keyEnd As Integer = rawUrl.IndexOf("/"c, 3)
+      Dim keyEnd As Integer = If(rawUrl.StartsWith("/i/"), rawUrl.IndexOf("/"c, 3), -1)
+      If keyEnd <> -1 Then
         Dim info As InstanceKeyInfo = CType(Me.InstanceKeys(rawUrl.Substring(3, keyEnd - 3), True), InstanceKeyInfo)
         If info Is Nothing OrElse info.IP <> context.RemoteIP Then
           SendStatus(context, 403) : Return
@@ -150,7 +149,7 @@ Partial Public Class Server
       End If
       context.Res.Close()
     Catch ex As Exception
-      context.Res.Abort()
+      listenerContext.Response.Abort()
     End Try
   End Sub
   Protected Sub SendStatus(ByVal context As ServerContext, ByVal statusCode As Integer)
