@@ -187,13 +187,14 @@ Partial Public Class Server
   Protected Function WritePlaylist(ByVal context As ServerContext, ByVal instanceKeyPath As String) As Boolean
     Dim index As Integer = context.FullName.LastIndexOf(MyPath.Sep)
     Dim name As String = context.FullName.Substring(index + 1).ToLower
-    Dim dirInfo As New DirectoryInfo(context.FullName.Substring(0, index))
+    Dim dirPath As String = context.FullName.Substring(0, index)
+    Dim dirInfo As New DirectoryInfo(dirPath)
     If Array.IndexOf(New String() {"all.m3u", "new.m3u", "all.wpl", "new.wpl"}, name) = -1 OrElse Not dirInfo.Exists Then Return False
     Dim items As ServerPathF()
     If name.StartsWith("all") Then
       items = Me.Files.GetFiles(context.Library, dirInfo)
     Else
-      items = Me.Files.GetNewFiles(context.FullName.Substring(0, index))
+      items = Me.Files.GetNewFiles(dirPath)
     End If
     Dim isM3U As Boolean = name.EndsWith(".m3u")
     Dim playlist As New System.Text.StringBuilder
