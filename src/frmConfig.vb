@@ -53,7 +53,9 @@ Public Class frmConfig
         ' Together with the column defaults, a blank cell is stored as "" instead of DBNull, which
         ' keeps the CStr calls in MergeToConfig from failing.
         viewUsers.DefaultCellStyle.DataSourceNullValue = ""
-        viewUsers.DataSource = tbUsers
+        ' Mono's DataGridView cannot add rows to a bound list, so there the grid stays unbound and
+        ' is copied from the table here and back into it in MergeToConfig.
+        If Type.GetType("Mono.Runtime") Is Nothing Then viewUsers.DataSource = tbUsers
 
         For i As Integer = 0 To Config.HomeLinks.Count - 1
             lstLibrary.Items.Add(Config.HomeLinks(i).FullName)
@@ -67,6 +69,11 @@ Public Class frmConfig
         For Each u As HTTPServer.Conf.User In Config.Users
             tbUsers.Rows.Add(u.ID, u.Pass)
         Next
+        If viewUsers.DataSource Is Nothing Then
+            For Each r As DataRowView In tbUsers.DefaultView
+                viewUsers.Rows.Add(r.Item("ID"), r.Item("PASS"))
+            Next
+        End If
         ' The CheckedChanged call above sets IsChanged, so it is reset here. Otherwise closing an
         ' untouched form would save and restart the server.
         IsChanged = False
@@ -175,6 +182,12 @@ Public Class frmConfig
             End If
 
             ' ユーザ情報を取り込む。
+            If viewUsers.DataSource Is Nothing Then
+                tbUsers.Clear()
+                For Each r As DataGridViewRow In viewUsers.Rows
+                    If Not r.IsNewRow AndAlso CStr(r.Cells(0).Value) <> "" Then tbUsers.LoadDataRow(New Object() {r.Cells(0).Value, r.Cells(1).Value}, True)
+                Next
+            End If
             Dim IdealUsers As New ArrayList
             For Each r As DataRow In tbUsers.Rows
                 IdealUsers.Add(New User(CStr(r.Item("ID")), CStr(r.Item("PASS"))))
@@ -315,7 +328,8 @@ Public Class frmConfig
             e.DrawFocusRectangle()
             objBrush.Dispose()
             ' 水平スクロールバー設定処理（D&D）
-            lstLibrary.HorizontalExtent = CInt(e.Graphics.MeasureString(strCurrent, lstLibrary.Font).Width)
+            Dim width As Integer = CInt(e.Graphics.MeasureString(strCurrent, lstLibrary.Font).Width)
+            If width > lstLibrary.HorizontalExtent Then lstLibrary.HorizontalExtent = width
         End If
     End Sub
 
@@ -358,16 +372,22 @@ Public Class frmConfig
     End Sub
 
     Private Sub viewUsers_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles viewUsers.CellValueChanged
-        Try
-            Dim c As System.Windows.Forms.DataGridViewCell = viewUsers.Rows.Item(e.RowIndex).Cells(e.ColumnIndex)
-            ' Clearing an ID deletes the whole row. Any exception from the removal is dropped, and
-            ' IsChanged is still set.
-            If e.ColumnIndex = 0 AndAlso c.Value = "" Then
-                viewUsers.Rows.RemoveAt(e.RowIndex)
-            End If
-        Catch ex As Exception
-        End Try
         IsChanged = True
+        ' The cell is read once the grid has left the row: under Mono a cell of the new row reads
+        ' empty until then, and removing the row being left ends the program. Before the window
+        ' exists the grid is only being filled.
+        If Not IsHandleCreated Then Exit Sub
+        BeginInvoke(New MethodInvoker(Sub()
+            Try
+                Dim c As System.Windows.Forms.DataGridViewCell = viewUsers.Rows.Item(e.RowIndex).Cells(e.ColumnIndex)
+                ' Clearing an ID deletes the whole row. Any exception from the removal is dropped,
+                ' and IsChanged is still set.
+                If e.ColumnIndex = 0 AndAlso c.Value = "" Then
+                    viewUsers.Rows.RemoveAt(e.RowIndex)
+                End If
+            Catch ex As Exception
+            End Try
+        End Sub))
     End Sub
 
     Private Sub viewUsers_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles viewUsers.CellValidating

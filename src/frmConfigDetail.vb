@@ -67,7 +67,9 @@ Public Class frmConfigDetail
             ' A cleared cell writes "" rather than DBNull back to the table, so the CStr calls in
             ' MergeToConfig never meet DBNull.
             .DefaultCellStyle.DataSourceNullValue = ""
-            .DataSource = Me.tbContentTypes
+            ' Mono's DataGridView cannot add rows to a bound list, so there the grid stays unbound
+            ' and is copied from the table in MergeFromConfig and back into it in MergeToConfig.
+            If Type.GetType("Mono.Runtime") Is Nothing Then .DataSource = Me.tbContentTypes
         End With
 
         ' アクセス制限の登録情報
@@ -149,6 +151,11 @@ Public Class frmConfigDetail
         For Each c As HTTPServer.Conf.ContentType In Me.Config.ContentTypes
             Me.tbContentTypes.Rows.Add(c.Extension, c.Type)
         Next
+        If Me.CT_viewContentTypes.DataSource Is Nothing Then
+            For Each r As DataRowView In Me.tbContentTypes.DefaultView
+                Me.CT_viewContentTypes.Rows.Add(r.Item("EXTENSION"), r.Item("TYPE"))
+            Next
+        End If
 
         'アクセス制限
         Me.RES_chkIndividualFolderRestriction.Checked = Me.Config.EnableIndividualFolderRestriction AndAlso Me.Config.EnableBasicAuthentication
@@ -202,6 +209,12 @@ Public Class frmConfigDetail
         Me.Config.MobileUserAgent = Me.txtMobileUserAgent.Text
 
         ' コンテンツタイプ
+        If Me.CT_viewContentTypes.DataSource Is Nothing Then
+            Me.tbContentTypes.Clear()
+            For Each r As DataGridViewRow In Me.CT_viewContentTypes.Rows
+                If Not r.IsNewRow AndAlso CStr(r.Cells(0).Value) <> "" Then Me.tbContentTypes.LoadDataRow(New Object() {r.Cells(0).Value, r.Cells(1).Value}, True)
+            Next
+        End If
         Dim tempList As New ArrayList
         For Each r As DataRow In Me.tbContentTypes.Rows
             tempList.Add(New HTTPServer.Conf.ContentType(CStr(r.Item("EXTENSION")), CStr(r.Item("TYPE"))))
@@ -279,21 +292,27 @@ Public Class frmConfigDetail
 
 #Region "コンテンツタイプ"
     Private Sub CT_viewContentTypes_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles CT_viewContentTypes.CellValueChanged
-        Try ' 大丈夫だとは思うけどエラーは握っておく
-            Dim c As DataGridViewCell = CT_viewContentTypes.Rows(e.RowIndex).Cells(e.ColumnIndex)
-            If e.ColumnIndex = 0 Then ' ファイルタイプは小文字に変換しておく
-                ' An empty extension deletes the whole row instead of storing an empty key.
-                If c.Value = "" Then
-                    CT_viewContentTypes.Rows.RemoveAt(e.RowIndex)
-                Else
-                    ' Assigning here raises CellValueChanged again. The second pass finds the
-                    ' value already lower-case and stops.
-                    c.Value = DirectCast(c.Value, String).ToLower()
-                End If
-            End If
-        Catch ex As Exception
-        End Try
         Me.IsChanged = True
+        ' The cell is read once the grid has left the row: under Mono a cell of the new row reads
+        ' empty until then, and removing the row being left ends the program. Before the window
+        ' exists the grid is only being filled.
+        If Not Me.IsHandleCreated Then Exit Sub
+        Me.BeginInvoke(New MethodInvoker(Sub()
+            Try ' 大丈夫だとは思うけどエラーは握っておく
+                Dim c As DataGridViewCell = CT_viewContentTypes.Rows(e.RowIndex).Cells(e.ColumnIndex)
+                If e.ColumnIndex = 0 Then ' ファイルタイプは小文字に変換しておく
+                    ' An empty extension deletes the whole row instead of storing an empty key.
+                    If c.Value = "" Then
+                        CT_viewContentTypes.Rows.RemoveAt(e.RowIndex)
+                    ElseIf c.Value <> DirectCast(c.Value, String).ToLower() Then
+                        ' Assigning here raises CellValueChanged again. The second pass finds the
+                        ' value already lower-case and stops.
+                        c.Value = DirectCast(c.Value, String).ToLower()
+                    End If
+                End If
+            Catch ex As Exception
+            End Try
+        End Sub))
     End Sub
     Private Sub CT_viewContentTypes_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles CT_viewContentTypes.CellValidating
         Try
@@ -498,9 +517,7 @@ Public Class frmConfigDetail
                 Return Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.ThisAndSub
             End Get
             Set(ByVal value As Boolean)
-                ' The value written is ignored, so any write selects this range, and the other two
-                ' getters then return False.
-                Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.ThisAndSub
+                If value Then Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.ThisAndSub
             End Set
         End Property
         Public Property radioRangeThis() As Boolean
@@ -508,7 +525,7 @@ Public Class frmConfigDetail
                 Return Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.This
             End Get
             Set(ByVal value As Boolean)
-                Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.This
+                If value Then Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.This
             End Set
         End Property
         Public Property radioRangeSub() As Boolean
@@ -516,7 +533,7 @@ Public Class frmConfigDetail
                 Return Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.SubFolders
             End Get
             Set(ByVal value As Boolean)
-                Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.SubFolders
+                If value Then Me.Range = HTTPServer.Conf.ViewerSetting.Ranges.SubFolders
             End Set
         End Property
     End Class

@@ -61,6 +61,10 @@ Public Class FormsTests
     Dim frm As New frmConfig(New Server)
     File.Delete(Conf.Configuration.SavePath)
     frm.Show()
+    ' The library tab painted with folders of different widths.
+    frm.TabControl1.SelectedTab = frm.TabPage2
+    Application.DoEvents()
+    Assert.Equal({outer, inner}, frm.lstLibrary.Items.Cast(Of String))
     frm.Close()
     Assert.False(File.Exists(Conf.Configuration.SavePath))
 
@@ -68,15 +72,48 @@ Public Class FormsTests
     frm = New frmConfig(New Server)
     frm.Show()
     frm.chkBasicAuthentication.Checked = True
-    CType(frm.viewUsers.DataSource, DataTable).Rows.Add("bob", "pw")
+    frm.TabControl1.SelectedTab = frm.TabPage3
+    TypeRow(frm.viewUsers, "bob", "pw")
+    TypeRow(frm.viewUsers, "carol", "pw1")
     frm.Close()
     Dim saved As Conf.Configuration = Conf.Configuration.Load
     Assert.Equal({outer, outer}, saved.HomeLinks.Select(Function(p) p.RootFolderPath))
     Assert.Equal({Nothing, Path.DirectorySeparatorChar & "Live"}, saved.HomeLinks.Select(Function(p) p.SubPath))
     Assert.Equal({outer}, saved.Libraries.Select(Function(l) l.FolderPath))
     Assert.Equal(RestrictionTypes.AllUsers, saved.Libraries(0).RestrictionType)
-    Assert.Equal("bob", saved.Users.Single.ID)
+    Assert.Equal({"bob", "carol"}, saved.Users.Select(Function(u) u.ID))
+    Assert.Equal("pw1", saved.Users(1).Pass)
     Assert.True(saved.EnableBasicAuthentication)
+  End Sub
+
+  <Fact>
+  Public Sub ClearingUserIdRemovesUser()
+    Conf.Configuration.Save(New Conf.Configuration With {.EnableBasicAuthentication = True, .Users = {New User("bob", "pw"), New User("carol", "pw")}})
+    Dim frm As New frmConfig(New Server)
+    frm.Show()
+    frm.TabControl1.SelectedTab = frm.TabPage3
+    TypeCell(frm.viewUsers, 0, 0, "")
+    Assert.True(frm.Visible)
+    frm.Close()
+    Assert.Equal("carol", Conf.Configuration.Load.Users.Single.ID)
+  End Sub
+
+  ''' <summary>Types the values into the grid's new row as a user does, cell by cell.</summary>
+  Private Sub TypeRow(ByVal grid As DataGridView, ByVal ParamArray values() As String)
+    Dim row As Integer = grid.NewRowIndex
+    For i As Integer = 0 To values.Length - 1
+      TypeCell(grid, row, i, values(i))
+    Next
+  End Sub
+
+  ''' <summary>Makes the cell current, edits its text, then moves on as Tab does: to the next cell, or the next row's first.</summary>
+  Private Sub TypeCell(ByVal grid As DataGridView, ByVal row As Integer, ByVal column As Integer, ByVal text As String)
+    grid.CurrentCell = grid.Rows(row).Cells(column)
+    grid.BeginEdit(True)
+    grid.EditingControl.Text = text
+    Dim nextCell As Integer = row * grid.ColumnCount + column + 1
+    grid.CurrentCell = grid.Rows(nextCell \ grid.ColumnCount).Cells(nextCell Mod grid.ColumnCount)
+    Application.DoEvents()
   End Sub
 
   <Fact>
@@ -86,13 +123,26 @@ Public Class FormsTests
     frm.Show()
     frm.txtPort.Text = "8123"
     frm.numNewFiles_Expires_Day.Value = 2
-    CType(frm.CT_viewContentTypes.DataSource, DataTable).Rows.Add("ogg", "audio/ogg")
+    frm.TabControl1.SelectedTab = frm.TabPage2
+    TypeRow(frm.CT_viewContentTypes, "OGG", "audio/ogg")
     CType(frm.viewer_lstFolders.Items(0), frmConfigDetail.viewer_Setting).txtPath = "/v/page.vhtml"
     frm.Close()
     Assert.Equal(8123, config.Port)
     Assert.Equal(TimeSpan.TicksPerDay * 2, config.NewFiles_Expires)
     Assert.Contains(config.ContentTypes, Function(c) c.Extension = "ogg" AndAlso c.Type = "audio/ogg")
     Assert.Equal("/v/page.vhtml", config.Viewers.Single.ViewerPath)
+  End Sub
+
+  <Fact>
+  Public Sub DetailDialogKeepsViewerRange()
+    Dim config As New Conf.Configuration With {.Viewers = {New ViewerSetting(Nothing, Nothing, Nothing, ViewerSetting.Ranges.SubFolders)}}
+    Dim frm As New frmConfigDetail(config)
+    frm.Show()
+    frm.TabControl1.SelectedTab = frm.TabPage4
+    frm.txtPageTitle.Text = "Songs"
+    frm.Close()
+    Assert.Equal("Songs", config.PageTitle)
+    Assert.Equal(ViewerSetting.Ranges.SubFolders, config.Viewers.Single.Range)
   End Sub
 
   <Fact>
