@@ -394,9 +394,15 @@ Public Class frmConfigDetail
         ' 選択されているアイテムをいちいち拾ってこなくていいように。
         Dim selectedItem As viewer_Setting
         With CType(sender, ListView)
-            ' Old bindings are cleared before new ones are added. A second Binding on the same
-            ' property would throw, and controls left bound would keep editing the previously
-            ' selected item. They are also cleared when nothing is selected.
+            ' Old bindings are cleared before new ones are added, also when nothing is selected;
+            ' a second Binding on the same property would throw. Under Mono a cleared Binding
+            ' still writes its control's value into its item whenever the control validates, so
+            ' each is first set to write nothing, else the previously selected item is edited.
+            For Each c As Control In New Control() {Me.viewer_txtPath, Me.viewer_txtPathM, Me.viewer_lblName, Me.viewer_lblNameM, Me.viewer_radioRangeThisAndSub, Me.viewer_radioRangeThis, Me.viewer_radioRangeSub}
+                For Each b As Binding In c.DataBindings
+                    b.DataSourceUpdateMode = DataSourceUpdateMode.Never
+                Next
+            Next
             Me.viewer_txtPath.DataBindings.Clear()
             Me.viewer_txtPathM.DataBindings.Clear()
             Me.viewer_lblName.DataBindings.Clear()

@@ -135,14 +135,22 @@ Public Class FormsTests
 
   <Fact>
   Public Sub DetailDialogKeepsViewerRange()
-    Dim config As New Conf.Configuration With {.Viewers = {New ViewerSetting(Nothing, Nothing, Nothing, ViewerSetting.Ranges.SubFolders)}}
+    Dim music As String = MakeDir("Music")
+    Dim config As New Conf.Configuration With {.Viewers = {New ViewerSetting(music, "/v/m.vhtml", Nothing, ViewerSetting.Ranges.SubFolders), New ViewerSetting(Nothing, "/v/root.vhtml", Nothing, ViewerSetting.Ranges.This)}}
     Dim frm As New frmConfigDetail(config)
     frm.Show()
     frm.TabControl1.SelectedTab = frm.TabPage4
+    ' Each row in turn, ending on the one the dialog did not select at the start.
+    For Each i As Integer In {1, 0, 1}
+      frm.viewer_lstFolders.Items(i).Selected = True
+      Application.DoEvents()
+    Next
     frm.txtPageTitle.Text = "Songs"
     frm.Close()
     Assert.Equal("Songs", config.PageTitle)
-    Assert.Equal(ViewerSetting.Ranges.SubFolders, config.Viewers.Single.Range)
+    Dim saved = config.Viewers.ToDictionary(Function(v) If(v.FolderPath, ""))
+    Assert.Equal({"/v/m.vhtml", "/v/root.vhtml"}, {saved(music).ViewerPath, saved("").ViewerPath})
+    Assert.Equal({ViewerSetting.Ranges.SubFolders, ViewerSetting.Ranges.This}, {saved(music).Range, saved("").Range})
   End Sub
 
   <Fact>
