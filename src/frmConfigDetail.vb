@@ -402,14 +402,8 @@ Public Class frmConfigDetail
                 For Each b As Binding In c.DataBindings
                     b.DataSourceUpdateMode = DataSourceUpdateMode.Never
                 Next
+                c.DataBindings.Clear()
             Next
-            Me.viewer_txtPath.DataBindings.Clear()
-            Me.viewer_txtPathM.DataBindings.Clear()
-            Me.viewer_lblName.DataBindings.Clear()
-            Me.viewer_lblNameM.DataBindings.Clear()
-            Me.viewer_radioRangeThisAndSub.DataBindings.Clear()
-            Me.viewer_radioRangeThis.DataBindings.Clear()
-            Me.viewer_radioRangeSub.DataBindings.Clear()
             If .SelectedIndices.Count > 0 Then
                 ' Every item in the list must be a viewer_Setting for this cast to succeed.
                 selectedItem = CType(.SelectedItems(0), viewer_Setting)
