@@ -39,6 +39,7 @@ Public Class HTTPContentType
 			If keySubClassesRoot Is Nothing Then GoTo INEXT
 
 			contentType = CType(keySubClassesRoot.GetValue("Content Type"), String)
+			keySubClassesRoot.Close()
 			If contentType Is Nothing Then GoTo INEXT
 
 			contentType = contentType.Trim
@@ -72,6 +73,7 @@ INEXT:		Next
 			If keySubClassesRoot Is Nothing Then Return ""
 
 			contentType = CType(keySubClassesRoot.GetValue("Content Type"), String)
+			keySubClassesRoot.Close()
 			If contentType Is Nothing Then Return ""
 
 			Return contentType.Trim

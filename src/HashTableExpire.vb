@@ -112,12 +112,16 @@ Public Class HashTableExpire
 
 					' ListExpire is ordered oldest expiry first, so the sweep stops at the
 					' first entry that has not expired. This holds because every entry uses
-					' the same SurvivalTime and renewals move an entry to the end.
-					If (Environment.TickCount <= itemInfoImp.ExpiryTime) Then Exit Do
+					' the same SurvivalTime and renewals move an entry to the end. The ticks
+					' are compared by their difference, which stays right when TickCount wraps.
+					If WrapTick(CLng(Environment.TickCount) - itemInfoImp.ExpiryTime) <= 0 Then Exit Do
 
-					' Calls this class's Remove, which also drops the entry from ListExpire
-					' and shrinks the list so the loop ends. The lock is re-entrant, so taking
-					' it again here does not block.
+					' An entry that the table no longer holds, as after the inherited Clear,
+					' is only dropped from the list, which shrinks so the loop ends.
+					If MyBase.Item(itemInfoImp.Key) IsNot itemInfoImp Then ListExpire.RemoveAt(0) : Continue Do
+
+					' Calls this class's Remove, which also drops the entry from ListExpire.
+					' The lock is re-entrant, so taking it again here does not block.
 					Remove(itemInfoImp.Key)
 				Loop
 			End SyncLock
@@ -155,9 +159,9 @@ Public Class HashTableExpire
 	''' <remarks></remarks>
 	Public Function UpdateExpire(ByVal itemEx As ItemInfo) As Boolean
 		SyncLock ListExpire
-			' Only the key is checked. itemEx must be the wrapper returned by GetItemInfo for
-			' the cast to succeed.
-			If Not Me.ContainsKey(itemEx.Key) Then
+			' itemEx must be the wrapper that the table holds now, as GetItemInfo returned it;
+			' one whose key has since expired or been added again is refused.
+			If MyBase.Item(itemEx.Key) IsNot itemEx Then
 				Return False
 			End If
 
@@ -174,8 +178,8 @@ Public Class HashTableExpire
 	Protected Sub UpdateExpireCore(ByVal itemEx As ItemInfoInner)
 		' SkipTime throttles renewals. With 0, every call renews. With 5000, calls within 5
 		' seconds of the last update are ignored.
-		If Environment.TickCount >= (itemEx.LastUpdateTime + _
-		  Me.SkipTime) Then
+		If WrapTick(CLng(Environment.TickCount) - itemEx.LastUpdateTime) >= _
+		  Me.SkipTime Then
 			itemEx.Update()
 
 			'優先度を下げる
@@ -304,6 +308,16 @@ Public Class HashTableExpire
 		End SyncLock
 	End Function
 
+	''' <summary>
+	''' Folds the sum or difference of two tick counts back into Integer the way
+	''' Environment.TickCount wraps after about 24.9 days.
+	''' </summary>
+	Protected Shared Function WrapTick(ByVal ticks As Long) As Integer
+		If ticks > Integer.MaxValue Then Return CInt(ticks - &H100000000L)
+		If ticks < Integer.MinValue Then Return CInt(ticks + &H100000000L)
+		Return CInt(ticks)
+	End Function
+
 	''' <summary>ItemInfo の内部使用を実装するためのクラス</summary>
 	''' <remarks></remarks>
 	Protected Class ItemInfoInner
@@ -325,8 +339,9 @@ Public Class HashTableExpire
 		Public Sub Update()
 			Me.pLastUpdateTime = Environment.TickCount
 			' Example: an update at tick 10000 with a survival time of 3600000 gives an expiry
-			' of 3610000.
-			Me.pExpiryTime = (Me.pLastUpdateTime + Me.pSurvivalTime)
+			' of 3610000. Past Integer.MaxValue it goes on from Integer.MinValue, as TickCount
+			' does.
+			Me.pExpiryTime = WrapTick(CLng(Me.pLastUpdateTime) + Me.pSurvivalTime)
 		End Sub
 
 		''' <summary>既定のコンストラクタ</summary>

@@ -10,9 +10,9 @@ Public Class ObjXmlSerializer
        ByVal type As Type) As Boolean
         Try
             Dim xmlSer As New XmlSerializer(type)
-            Dim fs As New FileStream(fileName, FileMode.Create)
-            xmlSer.Serialize(fs, Obj)
-            fs.Close()
+            Using fs As New FileStream(fileName, FileMode.Create)
+                xmlSer.Serialize(fs, Obj)
+            End Using
             Return True
         Catch ex As Exception
             Return False

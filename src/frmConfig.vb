@@ -272,6 +272,7 @@ Public Class frmConfig
         If frm.IsConfigChanged Then
             IsChanged = True
         End If
+        frm.Dispose()
     End Sub
 
 #End Region

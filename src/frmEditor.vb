@@ -4,9 +4,9 @@ Public Class frmEditor
 		Try
 			' Any failure to read the file is swallowed, and the window keeps its previous
 			' contents.
-			Dim sr As New System.IO.StreamReader(fileName)
-			Me.txtMain.Text = sr.ReadToEnd
-			sr.Close()
+			Using sr As New System.IO.StreamReader(fileName)
+				Me.txtMain.Text = sr.ReadToEnd
+			End Using
 
 			Me.Text = New System.IO.FileInfo(fileName).Name
 

@@ -64,6 +64,36 @@ Public Class ProtectionTests
   End Sub
 
   <Fact>
+  Public Sub CookieKeyOfAnotherAddressIsReplacedByWorkingKey()
+    StartIndividual()
+    Server.InstanceKeys.Add("abc", New Server.InstanceKeyInfo("127.0.0.2", "bob"))
+    Dim page As HttpResponseMessage = Request("/Music/", "bob:pw", header:="Cookie", value:="LOGIN_INSTANCE_KEY=abc")
+    Dim key As String = page.Headers.GetValues("Set-Cookie").Single.Split(";"c)(0).Split("="c)(1)
+    Assert.NotEqual("abc", key)
+    Assert.Equal("a.mp3", Body("/i/" & key & "/Music/a.mp3"))
+  End Sub
+
+  <Fact>
+  Public Sub ExpiringTableKeepsItsListInStepWithItsEntries()
+    Dim table As New HashTableExpire(Integer.MaxValue, 10)
+    ' A survival time past the largest tick count neither fails to add nor expires at once.
+    Assert.True(table.Add("long", 1))
+    Threading.Thread.Sleep(100)
+    Assert.Equal(1, table("long"))
+    ' A wrapper kept from before its key was removed and added again is not renewed.
+    Dim stale As HashTableExpire.ItemInfo = table.GetItemInfo("long")
+    table.Remove("long")
+    table.Add("long", 2)
+    Assert.False(table.UpdateExpire(stale))
+    ' Entries that the inherited Clear left in the expiry list do not hold the sweep.
+    Dim swept As New HashTableExpire(0, 10)
+    swept.Add("a", 1)
+    swept.Clear()
+    Threading.Thread.Sleep(100)
+    Assert.True(Threading.Tasks.Task.Run(Function() swept.Add("b", 2)).Wait(5000))
+  End Sub
+
+  <Fact>
   Public Sub AllPlaylistListsFolderFilesInPageOrder()
     StartServer(NewConfig(Music))
     Dim res As HttpResponseMessage = Request("/Music/all.m3u")

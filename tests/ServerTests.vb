@@ -40,6 +40,7 @@ Public Class ServerTests
     StartServer(NewConfig(Music))
     Assert.Equal("desktop http://127.0.0.1:" & Port & "/Music/Live/ c.mp3;", Body("/Music/Live/"))
     Assert.Equal("mobile c.mp3;", Body("/Music/Live/", agent:="Mozilla/5.0 (iPhone)"))
+    Assert.Equal("desktop http://127.0.0.1:" & Port & "/Music/Live/ c.mp3;", Body("/Music/Live/", agent:=Nothing))
     Assert.Equal("desktop http://127.0.0.1:" & Port & "/Music/Live/ c.mp3;", Body("/Music/Live/index.vhtml"))
     Assert.Equal("as is", Body("/Music/Live/Encore/"))
   End Sub
@@ -87,5 +88,20 @@ Public Class ServerTests
     Assert.NotEmpty(Directory.GetFiles(Application.StartupPath, "NewFiles_*.txt"))
     StartServer(Conf.Configuration.Load)
     Assert.Contains(link, Body("/"))
+  End Sub
+
+  <Fact>
+  Public Sub NewFilesCreatedInTwoLibrariesAtOnceStayListed()
+    StartServer(NewConfig(Music, Video))
+    Threading.Tasks.Parallel.For(0, 1000, Sub(i) File.WriteAllText(Path.Combine(If(i Mod 2 = 0, Music, Video), "n" & i & ".mp3"), "n"))
+    File.WriteAllText(Path.Combine(Music, "last.mp3"), "last")
+    ' Waited for with a bound, since tangled lists can keep the watcher threads looping.
+    Dim listed As Threading.Tasks.Task(Of Integer) = Threading.Tasks.Task.Run(Function()
+      WaitFor("/Music/new.m3u", "last.mp3")
+      Return Body("/Music/new.m3u").Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Length + Body("/Video/new.m3u").Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Length - 2
+    End Function)
+    Assert.True(listed.Wait(60000))
+    ' The newest KeepCount (100) files, each listed in its own library's playlist.
+    Assert.Equal(100, listed.Result)
   End Sub
 End Class

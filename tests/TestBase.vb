@@ -79,10 +79,10 @@ Public MustInherit Class TestBase
     Next
   End Sub
 
-  ''' <summary>GET path; user is "id:password" for Basic credentials.</summary>
+  ''' <summary>GET path; user is "id:password" for Basic credentials, and a Nothing agent sends no User-Agent.</summary>
   Protected Function Request(ByVal path As String, Optional ByVal user As String = Nothing, Optional ByVal agent As String = "Mozilla/5.0", Optional ByVal header As String = Nothing, Optional ByVal value As String = Nothing) As HttpResponseMessage
     Dim message As New HttpRequestMessage(HttpMethod.Get, If(path.StartsWith("http"), path, "http://127.0.0.1:" & Port & path))
-    message.Headers.TryAddWithoutValidation("User-Agent", agent)
+    If agent IsNot Nothing Then message.Headers.TryAddWithoutValidation("User-Agent", agent)
     If user IsNot Nothing Then message.Headers.TryAddWithoutValidation("Authorization", "Basic " & Convert.ToBase64String(Text.Encoding.ASCII.GetBytes(user)))
     If header IsNot Nothing Then message.Headers.TryAddWithoutValidation(header, value)
     Return Client.SendAsync(message).Result

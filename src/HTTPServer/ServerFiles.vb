@@ -84,8 +84,14 @@ Public Class ServerFiles
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                ' The watchers are let go first, so no new event reaches the lists.
+                For Each watcher As IO.FileSystemWatcher In Me.WatchersByPath.Values
+                    watcher.Dispose()
+                Next
                 ' Entries not yet written are flushed once. Repeated Dispose calls do nothing.
-                Me.SaveNewFiles()
+                SyncLock Me.NewFilesHashByFilePath
+                    Me.SaveNewFiles()
+                End SyncLock
             End If
         End If
         Me.disposedValue = True
@@ -215,6 +221,8 @@ Public Class ServerFiles
     ''' directory of the file.
     ''' </summary>
     Protected NewFilesHashByDirPath As New Hashtable ' Key=DirPathLower, Value=ArrayList(Of ServerPath)
+    ' Watcher events arrive on several threads at once, and requests read the lists meanwhile, so
+    ' each event, each read of the lists and each save holds the lock on NewFilesHashByFilePath.
     Protected NewFilesHashByFilePath As New Hashtable ' Key=FilePathLower, Value=ServerPath
     ''' <summary>
     ''' Save files are read newest to oldest, and reading stops once KeepCount usable lines are
@@ -275,11 +283,11 @@ Public Class ServerFiles
         If Me.Server.Config.NewFiles_KeepCount = 0 Then Return True
         If Me.UnSavedNewFiles.Count = 0 Then Return True
         Dim file As IO.FileInfo = Nothing
+        Dim writer As IO.StreamWriter = Nothing
         Try
             Dim files As IO.FileInfo() = Me.GetSaveNewFiles
             ' Appends to the newest existing save file rather than starting a new one.
             If files.Count > 0 Then file = files(files.Count - 1)
-            Dim writer As IO.StreamWriter = Nothing
             Do While Me.UnSavedNewFiles.Count > 0
                 If file Is Nothing Then
                     If writer IsNot Nothing Then
@@ -306,6 +314,8 @@ Public Class ServerFiles
             Loop
             writer.Close()
         Catch ex As Exception
+            ' The file is let go, so that later saves can open it again.
+            Try : writer.Close() : Catch : End Try
             Return False
         End Try
         Return True
@@ -335,15 +345,17 @@ Public Class ServerFiles
         Return files
     End Function
     Public Function GetNewFiles(ByVal path As String) As ServerPathF()
-        If path Is Nothing Then
-            Return CType(Me.NewFiles.ToArray(GetType(ServerPathF)), ServerPathF())
-        Else
-            ' Keys are lowercased. A directory with no new files yields an empty array, not
-            ' Nothing.
-            Dim list As ArrayList = CType(Me.NewFilesHashByDirPath(path.ToLower), ArrayList)
-            If list Is Nothing Then Return New ServerPathF() {}
-            Return CType(list.ToArray(GetType(ServerPathF)), ServerPathF())
-        End If
+        SyncLock Me.NewFilesHashByFilePath
+            If path Is Nothing Then
+                Return CType(Me.NewFiles.ToArray(GetType(ServerPathF)), ServerPathF())
+            Else
+                ' Keys are lowercased. A directory with no new files yields an empty array, not
+                ' Nothing.
+                Dim list As ArrayList = CType(Me.NewFilesHashByDirPath(path.ToLower), ArrayList)
+                If list Is Nothing Then Return New ServerPathF() {}
+                Return CType(list.ToArray(GetType(ServerPathF)), ServerPathF())
+            End If
+        End SyncLock
     End Function
     Protected Sub AddNewFile(ByVal info As IO.FileInfo, ByVal watcher As System.IO.FileSystemWatcher, Optional ByVal newDate As DateTime = #12:00:00 AM#)
         If Me.Server.Config.NewFiles_KeepCount = 0 Then Return
@@ -406,15 +418,17 @@ Public Class ServerFiles
     Protected Sub FileSystemWatcher_Created(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs)
         Try
             Dim info As New IO.FileInfo(e.FullPath)
-            Me.AddNewFile(info, CType(sender, IO.FileSystemWatcher), Date.Now)
-            ' Only the containing directory's listing is invalidated. Ancestor listings stay
-            ' cached.
-            Me.DirItems.Remove(info.Directory.FullName.ToLower)
-            ' Saves once KeepCount/10 entries are pending, with floating division. For example,
-            ' KeepCount 100 saves at 10, and KeepCount 5 saves every entry.
-            If Me.UnSavedNewFiles.Count >= Me.Server.Config.NewFiles_KeepCount / 10 Then
-                Me.SaveNewFiles()
-            End If
+            SyncLock Me.NewFilesHashByFilePath
+                Me.AddNewFile(info, CType(sender, IO.FileSystemWatcher), Date.Now)
+                ' Only the containing directory's listing is invalidated. Ancestor listings stay
+                ' cached.
+                Me.DirItems.Remove(info.Directory.FullName.ToLower)
+                ' Saves once KeepCount/10 entries are pending, with floating division. For
+                ' example, KeepCount 100 saves at 10, and KeepCount 5 saves every entry.
+                If Me.UnSavedNewFiles.Count >= Me.Server.Config.NewFiles_KeepCount / 10 Then
+                    Me.SaveNewFiles()
+                End If
+            End SyncLock
         Catch ex As Exception
 
         End Try
@@ -422,8 +436,10 @@ Public Class ServerFiles
     Protected Sub FileSystemWatcher_Deleted(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs)
         Try
             Dim info As New IO.FileInfo(e.FullPath)
-            Me.RemoveNewFile(info, CType(sender, IO.FileSystemWatcher))
-            Me.DirItems.Remove(info.Directory.FullName.ToLower)
+            SyncLock Me.NewFilesHashByFilePath
+                Me.RemoveNewFile(info, CType(sender, IO.FileSystemWatcher))
+                Me.DirItems.Remove(info.Directory.FullName.ToLower)
+            End SyncLock
         Catch ex As Exception
 
         End Try
@@ -485,11 +501,13 @@ Public Class ServerFiles
         If rLength <> -1 Then
             Dim parentPath As String = path.Substring(0, rLength)
             arr.Add(parentPath)
-            Dim childPath As String = path.Substring(rLength + 1)
+            ' Below a root such as c:\ the child path starts without a separator. The Trim drops
+            ' the one that starts it elsewhere, and TrimEnd the one that ends the root.
+            Dim childPath As String = path.Substring(rLength)
             Dim childNames As String() = childPath.Trim(MyPath.Sep).Split(MyPath.Sep)
             Dim index As Integer
             For index = 0 To childNames.Length - 2
-                parentPath &= MyPath.Sep & childNames(index)
+                parentPath = parentPath.TrimEnd(MyPath.Sep) & MyPath.Sep & childNames(index)
                 arr.Add(parentPath)
             Next
         End If

@@ -51,9 +51,12 @@ Public Class ServerIcon
                     ' An empty extension maps to a file named "icon" with no extension.
                     Dim tempFile As New System.IO.FileInfo((ExtIconCacheDirectory.FullName & MyPath.Sep) + IIf(extension = "", "icon", "icon." & extension.ToLower))
                     If tempFile.Exists = False Then tempFile.Create().Close()
-                    Dim tempImage As System.Drawing.Bitmap = System.Drawing.Icon.ExtractAssociatedIcon(tempFile.FullName).ToBitmap
+                    Dim tempIcon As System.Drawing.Icon = System.Drawing.Icon.ExtractAssociatedIcon(tempFile.FullName)
+                    Dim tempImage As System.Drawing.Bitmap = tempIcon.ToBitmap
                     Dim stream As New System.IO.MemoryStream()
                     tempImage.Save(stream, ServerIcon.IconFormat)
+                    tempImage.Dispose()
+                    tempIcon.Dispose()
                     stream.Flush()
                     ' Shrinking Capacity to Length makes GetBuffer return exactly the PNG bytes.
                     stream.Capacity = CInt(stream.Length)

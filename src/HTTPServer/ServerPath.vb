@@ -129,8 +129,9 @@ Public MustInherit Class ServerPath
     End Property
 
     Public Shared Function ToHRef(ByVal path As String) As String
-        ' Besides the separators, only '#', '&' and '+' are escaped. "a#b" becomes "a%23b".
-        Return path.Trim(MyPath.Sep).Replace(MyPath.Sep, "/"c).Replace("#", "%23").Replace("&", "%26").Replace("+", "%2B")
+        ' Besides the separators, only '%', '#', '&' and '+' are escaped. "a#b" becomes "a%23b".
+        ' '%' goes first, so the escapes added after it stay as they are.
+        Return path.Trim(MyPath.Sep).Replace(MyPath.Sep, "/"c).Replace("%", "%25").Replace("#", "%23").Replace("&", "%26").Replace("+", "%2B")
     End Function
 End Class
 End Namespace

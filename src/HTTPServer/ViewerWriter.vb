@@ -38,8 +38,9 @@ Namespace HTTPServer
 
         Public Function Write(context As ServerContext, Optional ByVal ViewerFilePath As System.IO.FileInfo = Nothing) As Boolean
             Dim Mobile As Boolean = False
-            Dim S = context.Req.UserAgent.ToLower
-            ' The agent is lowercased; Server.Run lowercases the entries.
+            Dim S = If(context.Req.UserAgent, "").ToLower
+            ' The agent is lowercased; Server.Run lowercases the entries. A request without one
+            ' gets the desktop page.
             For Each t As String In Server.MobileUserAgents
                 Dim index = S.IndexOf(t)
                 If index <> -1 Then Mobile = True : Exit For
@@ -111,12 +112,12 @@ Namespace HTTPServer
 
                     VP = CType(ViewersCache.Item(key, True), Viewer)
                     If VP Is Nothing Then
-                        Dim reader As New System.IO.StreamReader(viewPath)
-                        If reader IsNot Nothing Then
-                            VP = New Viewer(reader)
-                            reader.Close()
-                            ViewersCache.Item(key, False) = VP
-                        End If
+                        Using reader As New System.IO.StreamReader(viewPath)
+                            If reader IsNot Nothing Then
+                                VP = New Viewer(reader)
+                                ViewersCache.Item(key, False) = VP
+                            End If
+                        End Using
                     End If
                 Catch ex As Exception
 

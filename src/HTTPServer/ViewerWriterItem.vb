@@ -139,8 +139,10 @@ Namespace HTTPServer
                   End If
                   Server.InstanceKeys.UpdateExpire(InstanceItemInfo)
                 Else
-                  ' An IP mismatch discards the cookie value, so a new key is created and sent.
+                  ' An IP mismatch discards the cookie value, so a new key is created, sent and
+                  ' registered.
                   InstanceKey = Nothing
+                  InstanceItemInfo = Nothing
                 End If
               End If
             End If
@@ -148,7 +150,8 @@ Namespace HTTPServer
               InstanceKey = Server.CreateInstanceKey()
               .SetCookie("LOGIN_INSTANCE_KEY", InstanceKey)
             End If
-            ' Registers the key when the cookie was absent or unknown to the table.
+            ' Registers the key when the cookie was absent, unknown to the table or issued to
+            ' another address.
             If InstanceItemInfo Is Nothing Then
               Dim InstanceInfo As New Server.InstanceKeyInfo(.RemoteIP, .LoginIDKey)
               Server.InstanceKeys.Add(InstanceKey, InstanceInfo)
