@@ -136,7 +136,7 @@ Public Class frmConfigDetail
         ' The "/" gives a Double, and CLng rounds it to the nearest whole minute instead of
         ' truncating. Example: 1 day 2 h 30 min is 1590 minutes. Mod 60 gives 30 and leaves 26,
         ' Mod 24 gives 2 and leaves 1 day.
-        Dim t As Long = CLng(Me.Config.NewFiles_Expires / 600000000)
+        Dim t As Long = CLng(Me.Config.NewFiles_Expires / TimeSpan.TicksPerMinute)
         Me.numNewFiles_Expires_Minute.Value = t Mod 60 : t \= 60
         Me.numNewFiles_Expires_Hour.Value = t Mod 24 : t \= 24
         ' The stored values must lie within the controls' ranges (days up to 10000, counts up to
@@ -202,7 +202,7 @@ Public Class frmConfigDetail
         ' This is the reverse of the split done when loading, at 10000000 ticks per second.
         ' Example: 1 d 2 h 30 min is 86400 + 7200 + 1800 = 95400 s, which is 954000000000 ticks.
         ' The sum is taken in Decimal, and even 10000 days times 1e7 fits in a Long.
-        Me.Config.NewFiles_Expires = 10000000L * CLng(Me.numNewFiles_Expires_Minute.Value * 60 + Me.numNewFiles_Expires_Hour.Value * 60 * 60 + Me.numNewFiles_Expires_Day.Value * 60 * 60 * 24)
+        Me.Config.NewFiles_Expires = TimeSpan.TicksPerSecond * CLng(Me.numNewFiles_Expires_Minute.Value * 60 + Me.numNewFiles_Expires_Hour.Value * 60 * 60 + Me.numNewFiles_Expires_Day.Value * 60 * 60 * 24)
         Me.Config.NewFiles_List_HideByExpires = Me.chkNewFiles_List_HideByExpires.Checked
 
         'モバイルユーザーエイジェント
@@ -602,7 +602,7 @@ Public Class frmConfigDetail
     Private Sub viewer_btnView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles viewer_btnView.Click
         If Me.viewer_txtPath.Text = "" Then
             ' デフォルトの場合
-            Dim r As New IO.StreamReader(HTTPServer.Server.OpenInnerFile("viewer.vhtml"))
+            Dim r As New IO.StreamReader(HTTPServer.Server.OpenInnerFile(HTTPServer.Server.DEFAULT_VIEWER))
             Me.frmEditor.OpenText(r.ReadToEnd, "デフォルトビューワ")
             r.Close()
         Else
@@ -612,7 +612,7 @@ Public Class frmConfigDetail
     Private Sub viewer_btnViewM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles viewer_btnViewM.Click
         If Me.viewer_txtPathM.Text = "" Then
             ' デフォルトの場合
-            Dim r As New IO.StreamReader(HTTPServer.Server.OpenInnerFile("viewer.vhtml"))
+            Dim r As New IO.StreamReader(HTTPServer.Server.OpenInnerFile(HTTPServer.Server.DEFAULT_VIEWER_M))
             Me.frmEditor.OpenText(r.ReadToEnd, "デフォルトビューワ（モバイル版）")
             r.Close()
         Else

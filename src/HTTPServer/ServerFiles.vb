@@ -268,7 +268,7 @@ Public Class ServerFiles
                 Dim info As New IO.FileInfo(data(0))
                 ' Each line stores whole seconds, and seconds × 10,000,000 gives ticks. For
                 ' example, 5 s becomes 50,000,000 ticks. A malformed line throws and is skipped.
-                Dim longDate As Long = Long.Parse(data(1)) * 1000 * 10000
+                Dim longDate As Long = Long.Parse(data(1)) * TimeSpan.TicksPerSecond
                 Me.AddNewFile(info, CType(watchers(index), IO.FileSystemWatcher), New DateTime(longDate))
             Catch ex As Exception
 
@@ -302,7 +302,7 @@ Public Class ServerFiles
                     writer.BaseStream.Position = writer.BaseStream.Length
                 End If
                 Dim path As ServerPathF = CType(Me.UnSavedNewFiles(0), ServerPathF)
-                Dim longDate As String = CLng(path.NewDate.Ticks / (1000 * 10000)).ToString
+                Dim longDate As String = CLng(path.NewDate.Ticks / TimeSpan.TicksPerSecond).ToString
                 writer.WriteLine(path.Info.FullName & NEWFILES_SEPARATOR & longDate)
                 ' Each entry is dequeued right after it is written. After an exception, only the
                 ' unwritten entries remain queued.
@@ -326,7 +326,7 @@ Public Class ServerFiles
             ' The name is the count of seconds since DateTime zero. If that name is taken, the
             ' loop waits a second for the next count. Name order follows time order while the
             ' counts keep the same number of digits.
-            info = New System.IO.FileInfo(Application.StartupPath & MyPath.Sep & "NewFiles_" & CLng(Date.Now.Ticks / 1000 / 10000).ToString & ".txt")
+            info = New System.IO.FileInfo(Application.StartupPath & MyPath.Sep & FILENAME_NewFiles & "_" & CLng(Date.Now.Ticks / TimeSpan.TicksPerSecond).ToString & ".txt")
             If info.Exists = False Then Exit Do
             System.Threading.Thread.Sleep(1000)
         Loop
@@ -334,7 +334,7 @@ Public Class ServerFiles
     End Function
     Protected Function GetSaveNewFiles() As IO.FileInfo()
         Dim dir As New IO.DirectoryInfo(Application.StartupPath)
-        Dim files As IO.FileInfo() = dir.GetFiles("NewFiles_*.txt")
+        Dim files As IO.FileInfo() = dir.GetFiles(FILENAME_NewFiles & "_*.txt")
         Dim list As New ArrayList
         For Each file As IO.FileInfo In files
             list.Add(file.Name)

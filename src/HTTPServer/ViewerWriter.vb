@@ -14,11 +14,11 @@ Namespace HTTPServer
         Public Sub New(iServer As Server, config As Conf.Configuration)
             Me.Server = iServer
 
-            Dim readerDefault As New System.IO.StreamReader(Server.OpenInnerFile("viewer.vhtml"))
+            Dim readerDefault As New System.IO.StreamReader(Server.OpenInnerFile(Server.DEFAULT_VIEWER))
             DefaultViewer = New Viewer(readerDefault)
             readerDefault.Close()
 
-            Dim readerDefaultM As New System.IO.StreamReader(Server.OpenInnerFile("viewer.vhtml"))
+            Dim readerDefaultM As New System.IO.StreamReader(Server.OpenInnerFile(Server.DEFAULT_VIEWER_M))
             DefaultViewerM = New Viewer(readerDefaultM)
             readerDefaultM.Close()
 
@@ -72,9 +72,9 @@ Namespace HTTPServer
                 Do
                     Dim viewerFilePath As String
                     If isMobile Then
-                        viewerFilePath = parent & MyPath.Sep & "index_m.vhtml"
+                        viewerFilePath = parent & MyPath.Sep & Server.INDEX_FILENAME_VIEWER_M
                     Else
-                        viewerFilePath = parent & MyPath.Sep & "index.vhtml"
+                        viewerFilePath = parent & MyPath.Sep & Server.INDEX_FILENAME_VIEWER
                     End If
 
                     Dim info As New IO.FileInfo(viewerFilePath)

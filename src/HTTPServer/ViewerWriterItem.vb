@@ -125,8 +125,8 @@ Namespace HTTPServer
           If .LoginIDKey IsNot Nothing Then
             Dim InstanceKey As String = Nothing
             Dim InstanceItemInfo As HashTableExpire.ItemInfo = Nothing
-            If .Req.Cookies("LOGIN_INSTANCE_KEY") IsNot Nothing Then
-              InstanceKey = .Req.Cookies("LOGIN_INSTANCE_KEY").Value
+            If .Req.Cookies(Server.COOKIE_INSTANCE_KEY) IsNot Nothing Then
+              InstanceKey = .Req.Cookies(Server.COOKIE_INSTANCE_KEY).Value
               ' An instance key from the cookie is reused only if it is still in the table and was
               ' issued to the same remote IP. A reused key takes the current login key (compared
               ' case-insensitively) and gets its expiry extended.
@@ -148,7 +148,7 @@ Namespace HTTPServer
             End If
             If InstanceKey Is Nothing Then
               InstanceKey = Server.CreateInstanceKey()
-              .SetCookie("LOGIN_INSTANCE_KEY", InstanceKey)
+              .SetCookie(Server.COOKIE_INSTANCE_KEY, InstanceKey)
             End If
             ' Registers the key when the cookie was absent, unknown to the table or issued to
             ' another address.
@@ -377,7 +377,7 @@ Namespace HTTPServer
                     Dim mstr As String = HRefRoot & "?icon=" & item.ExtensionLower
                     mb = EncodeText(mstr)
                   Case ViewerSegment.SegmentType.Parents, ViewerSegment.SegmentType.Directories
-                    Dim mstr As String = HRefRoot & "?icon=folder"
+                    Dim mstr As String = HRefRoot & "?icon=" & Server.FOLDER_ICON_EXTENSION
                     mb = EncodeText(mstr)
                 End Select
               Case ViewerSegment.SegmentType.PARENT_HREF
@@ -396,7 +396,7 @@ Namespace HTTPServer
               Case ViewerSegment.SegmentType.PARENT_IMGSRC
                 Select Case ParentType
                   Case ViewerSegment.SegmentType.NewFiles
-                    Dim mstr As String = HRefRoot & "?icon=folder"
+                    Dim mstr As String = HRefRoot & "?icon=" & Server.FOLDER_ICON_EXTENSION
                     mb = EncodeText(mstr)
                 End Select
               Case ViewerSegment.SegmentType.NOT_CURRENT
