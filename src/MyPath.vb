@@ -86,14 +86,13 @@ Public Class MyPath
 
     Public Shared Function GetFileName(ByVal path As String) As String
         If path Is Nothing Then Return Nothing
-        Dim d As String = path
         Dim indexSlash As Integer
         Dim seps(1) As Char
         seps(0) = MyPath.Sep
         ' The volume separator counts as well, so "c:file" yields "file". A trailing separator
         ' yields "".
         seps(1) = System.IO.Path.VolumeSeparatorChar
-        indexSlash = d.LastIndexOfAny(seps)
+        indexSlash = path.LastIndexOfAny(seps)
         If (indexSlash = -1) Then
             Return path
         Else

@@ -202,12 +202,10 @@ Partial Public Class Server
     '拡張指定を切る
   Dim query As String = ""
   Dim firstIndex As Integer = rawUrl.IndexOf("?"c, 0)
-  Dim rawUrl0 As String = rawUrl
     If firstIndex <> -1 Then
-      rawUrl = rawUrl0.Substring(0, firstIndex)
-      query = rawUrl0.Substring(firstIndex + 1)
+      query = rawUrl.Substring(firstIndex + 1)
+      rawUrl = rawUrl.Substring(0, firstIndex)
     End If
-    rawUrl0 = Nothing
     ' This runs before the OtherIsProtected check, so a path like "/i/x/..." is always anonymous,
     ' even when everything else needs a login.
     If rawUrl.StartsWith("/i/") AndAlso rawUrl.IndexOf("/"c, 3) <> -1 Then Return AuthenticationSchemes.Anonymous

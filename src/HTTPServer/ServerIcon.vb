@@ -29,13 +29,11 @@ Public Class ServerIcon
         stream.Read(buffer, 0, CInt(stream.Length))
         stream.Close()
         ServerIcon.DefaultFolderIcon = New ResponseData(buffer, Date.Now, ServerIcon.ContentType)
-        stream = Nothing
         stream = Server.OpenInnerFile(DEFAULT_FILE_ICON_FILENAME)
         ReDim buffer(CInt(stream.Length - 1))
         stream.Read(buffer, 0, CInt(stream.Length))
         stream.Close()
         ServerIcon.DefaultFileIcon = New ResponseData(buffer, Date.Now, ServerIcon.ContentType)
-        stream = Nothing
     End Sub
     Public Shared Function GetIconData(ByVal extension As String) As ResponseData
         ' Serializes cache access and creation of the placeholder files.

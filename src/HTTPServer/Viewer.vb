@@ -228,8 +228,7 @@ Namespace HTTPServer
             ' An empty template yields no segments at all.
             If p1 < Text.Length Then
                 Dim bufFinal() As Byte = Encoding.GetBytes(Text.Substring(p1))
-                Dim segmentOther As New ViewerSegment(ViewerSegment.SegmentType.ByteArray, bufFinal)
-                segmentList.Add(segmentOther)
+                segmentList.Add(New ViewerSegment(ViewerSegment.SegmentType.ByteArray, bufFinal))
             End If
 
             CreateSegments = CType(segmentList.ToArray(GetType(ViewerSegment)), ViewerSegment())

@@ -42,8 +42,7 @@ Namespace HTTPServer
             ' The agent is lowercased; Server.Run lowercases the entries. A request without one
             ' gets the desktop page.
             For Each t As String In Server.MobileUserAgents
-                Dim index = S.IndexOf(t)
-                If index <> -1 Then Mobile = True : Exit For
+                If S.IndexOf(t) <> -1 Then Mobile = True : Exit For
             Next
 
             If ViewerFilePath Is Nothing Then

@@ -213,32 +213,28 @@ Namespace HTTPServer
             ' Pages without a library, such as the root, get no playlist link.
             If Context.Library Is Nothing Then
             ElseIf Context.Library.IsProtected Then
-              Dim InstanceDirHref As String = InstanceKeyPath & DirHRef
-              mb = EncodeText(HRefRoot & InstanceDirHref & "/all.wpl")
+              mb = EncodeText(HRefRoot & InstanceKeyPath & DirHRef & "/all.wpl")
             Else
               mb = EncodeText(HRefRoot & DirHRef & "/all.wpl")
             End If
           Case ViewerSegment.SegmentType.WPL_NEW
             If Context.Library Is Nothing Then
             ElseIf Context.Library.IsProtected Then
-              Dim InstanceDirHref As String = InstanceKeyPath & DirHRef
-              mb = EncodeText(HRefRoot & InstanceDirHref & "/new.wpl")
+              mb = EncodeText(HRefRoot & InstanceKeyPath & DirHRef & "/new.wpl")
             Else
               mb = EncodeText(HRefRoot & DirHRef & "/new.wpl")
             End If
           Case ViewerSegment.SegmentType.M3U
             If Context.Library Is Nothing Then
             ElseIf Context.Library.IsProtected Then
-              Dim InstanceDirHref As String = InstanceKeyPath & DirHRef
-              mb = EncodeText(HRefRoot & InstanceDirHref & "/all.m3u")
+              mb = EncodeText(HRefRoot & InstanceKeyPath & DirHRef & "/all.m3u")
             Else
               mb = EncodeText(HRefRoot & DirHRef & "/all.m3u")
             End If
           Case ViewerSegment.SegmentType.M3U_NEW
             If Context.Library Is Nothing Then
             ElseIf Context.Library.IsProtected Then
-              Dim InstanceDirHref As String = InstanceKeyPath & DirHRef
-              mb = EncodeText(HRefRoot & InstanceDirHref & "/new.m3u")
+              mb = EncodeText(HRefRoot & InstanceKeyPath & DirHRef & "/new.m3u")
             Else
               mb = EncodeText(HRefRoot & DirHRef & "/new.m3u")
             End If
@@ -246,70 +242,57 @@ Namespace HTTPServer
           Case ViewerSegment.SegmentType.NEED_LOGIN
             If (Not Server.ProtectionType = Server.ProtectionTypes.None AndAlso _
                 Context.LoginIDKey Is Nothing) Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
               ' Conditional blocks recurse without SubItem. Inside a list item, item fields nested
               ' in such a block render nothing.
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.IS_ROOT
             If Context.RootType = ServerContext.RootTypes.Root Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.NOT_ROOT
             If Not Context.RootType = ServerContext.RootTypes.Root Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.IS_HOME
             If Context.IsHome Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.NOT_HOME
             If Not Context.IsHome Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.IS_ALLOWED
             If Context.LoginIDKey IsNot Nothing Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.NOT_ALLOWED
             If Context.LoginIDKey Is Nothing Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.FILES_IS_0
             If Files.Count = 0 Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.FILES_NOT_0
             If Files.Count > 0 Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.DIRECTORIES_IS_0
             If Directories.Count = 0 Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.DIRECTORIES_NOT_0
             If Directories.Count > 0 Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.NEWFILES_IS_0
             If NewFiles.Count = 0 Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
           Case ViewerSegment.SegmentType.NEWFILES_NOT_0
             If NewFiles.Count > 0 Then
-              Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-              CreatePageToMemory(memory, ssegment, Segment.Type)
+              CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), Segment.Type)
             End If
         End Select
 
@@ -358,8 +341,7 @@ Namespace HTTPServer
                     mb = EncodeText(mstr)
                   Case ViewerSegment.SegmentType.Parents, ViewerSegment.SegmentType.Directories
                     Dim item As ServerPathD = CType(SubItem, ServerPathD)
-                    Dim mstr As String = HRefRoot & item.HRef & "/"
-                    mb = EncodeText(mstr)
+                    mb = EncodeText(HRefRoot & item.HRef & "/")
                 End Select
               Case ViewerSegment.SegmentType.TEXT
                 Select Case ParentType
@@ -374,18 +356,15 @@ Namespace HTTPServer
                 Select Case ParentType
                   Case ViewerSegment.SegmentType.Files, ViewerSegment.SegmentType.NewFiles
                     Dim item As ServerPathF = CType(SubItem, ServerPathF)
-                    Dim mstr As String = HRefRoot & "?icon=" & item.ExtensionLower
-                    mb = EncodeText(mstr)
+                    mb = EncodeText(HRefRoot & "?icon=" & item.ExtensionLower)
                   Case ViewerSegment.SegmentType.Parents, ViewerSegment.SegmentType.Directories
-                    Dim mstr As String = HRefRoot & "?icon=" & Server.FOLDER_ICON_EXTENSION
-                    mb = EncodeText(mstr)
+                    mb = EncodeText(HRefRoot & "?icon=" & Server.FOLDER_ICON_EXTENSION)
                 End Select
               Case ViewerSegment.SegmentType.PARENT_HREF
                 Select Case ParentType
                   Case ViewerSegment.SegmentType.NewFiles
                     Dim Item As ServerPathF = CType(SubItem, ServerPathF)
-                    Dim mstr As String = HRefRoot & Item.ParentHRef & "/"
-                    mb = EncodeText(mstr)
+                    mb = EncodeText(HRefRoot & Item.ParentHRef & "/")
                 End Select
               Case ViewerSegment.SegmentType.PARENT_TEXT
                 Select Case ParentType
@@ -396,8 +375,7 @@ Namespace HTTPServer
               Case ViewerSegment.SegmentType.PARENT_IMGSRC
                 Select Case ParentType
                   Case ViewerSegment.SegmentType.NewFiles
-                    Dim mstr As String = HRefRoot & "?icon=" & Server.FOLDER_ICON_EXTENSION
-                    mb = EncodeText(mstr)
+                    mb = EncodeText(HRefRoot & "?icon=" & Server.FOLDER_ICON_EXTENSION)
                 End Select
               Case ViewerSegment.SegmentType.NOT_CURRENT
                 Select Case ParentType
@@ -407,8 +385,7 @@ Namespace HTTPServer
                     ' path comparison ignores case. On the root page DirInfo is Nothing, so it
                     ' always renders.
                     If DirInfo Is Nothing OrElse String.Compare(DirInfo.FullName, item.Info.Directory.FullName, True) <> 0 Then
-                      Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-                      CreatePageToMemory(memory, ssegment, ParentType, SubItem)
+                      CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), ParentType, SubItem)
                     End If
                 End Select
               Case ViewerSegment.SegmentType.NEW_DATE
@@ -430,8 +407,7 @@ Namespace HTTPServer
                     ' Uses the same threshold as the recent-file filter in Write, so the "new"
                     ' mark and the list agree.
                     If item.NewDate.Ticks > ExpiresTicks Then
-                      Dim ssegment() As ViewerSegment = CType(Segment.Data, ViewerSegment())
-                      CreatePageToMemory(memory, ssegment, ParentType, SubItem)
+                      CreatePageToMemory(memory, CType(Segment.Data, ViewerSegment()), ParentType, SubItem)
                     End If
                 End Select
             End Select
