@@ -106,57 +106,57 @@ Public Class MyPath
     ''' </summary>
     Public Shared Function GetPathRoot(ByVal path As String) As String
         If path Is Nothing Then Return Nothing
-        Dim charp As Char = MyPath.Sep
-        Dim len As Integer
-        Dim length As Integer
-        Dim num3 As Integer
+        Dim sepChar As Char = MyPath.Sep
+        Dim rootLen As Integer
+        Dim i As Integer
+        Dim j As Integer
         Dim builder As New StringBuilder(path, path.Length)
-        len = 0
-        While (len < builder.Length) AndAlso (builder(len) = charp)
-            len += 1
+        rootLen = 0
+        While (rootLen < builder.Length) AndAlso (builder(rootLen) = sepChar)
+            rootLen += 1
         End While
-        length = len + 1
-        While length < builder.Length
-            If builder.Chars(length) = charp Then
-                num3 = length + 1
-                While (num3 < builder.Length) AndAlso (builder.Chars(num3) = charp)
-                    num3 += 1
+        i = rootLen + 1
+        While i < builder.Length
+            If builder.Chars(i) = sepChar Then
+                j = i + 1
+                While (j < builder.Length) AndAlso (builder.Chars(j) = sepChar)
+                    j += 1
                 End While
-                If ((num3 - length) >= 2) Then
-                    builder.Remove(length + 1, (num3 - length) - 1)
+                If ((j - i) >= 2) Then
+                    builder.Remove(i + 1, (j - i) - 1)
                 End If
             End If
-            length += 1
+            i += 1
         End While
-        If (len > 2) Then
-            builder.Remove(0, len - 2)
+        If (rootLen > 2) Then
+            builder.Remove(0, rootLen - 2)
         End If
-        If (len >= 2) Then
-            length = 2
-            Dim num As Integer = 0
-            While length < builder.Length
-                If (builder.Chars(length) = charp) Then
-                    num += 1
-                    If (num >= 2) Then
+        If (rootLen >= 2) Then
+            i = 2
+            Dim count As Integer = 0
+            While i < builder.Length
+                If (builder.Chars(i) = sepChar) Then
+                    count += 1
+                    If (count >= 2) Then
                         Exit While
                     End If
                 End If
-                length += 1
+                i += 1
             End While
         Else
-            length = 0
-            While length < builder.Length
-                If builder(length) = charp Then
+            i = 0
+            While i < builder.Length
+                If builder(i) = sepChar Then
                     Exit While
                 End If
-                length += 1
+                i += 1
             End While
-            length += 1
-            If length > builder.Length Then
-                length = builder.Length
+            i += 1
+            If i > builder.Length Then
+                i = builder.Length
             End If
         End If
-        Return builder.ToString(0, length)
+        Return builder.ToString(0, i)
     End Function
 
     '表示path是否包含了subPath

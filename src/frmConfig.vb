@@ -288,11 +288,11 @@ Public Class frmConfig
                 Exit Sub
             End If
 
-            For Each temp As String In lstLibrary.Items
-                Dim temp_d As New System.IO.DirectoryInfo(temp)
+            For Each libraryPath As String In lstLibrary.Items
+                Dim libraryFolder As New System.IO.DirectoryInfo(libraryPath)
                 ' Entries are compared by last folder name only, so two different paths that end
                 ' in the same name cannot both be added.
-                If String.Compare(folder.Name, temp_d.Name, True) = 0 Then
+                If String.Compare(folder.Name, libraryFolder.Name, True) = 0 Then
                     MessageBox.Show("既に同じ名前のフォルダがあります！")
                     Exit Sub
                 End If

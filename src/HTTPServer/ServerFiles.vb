@@ -486,24 +486,24 @@ Public Class ServerFiles
     ''' </summary>
     Protected Function GetWatcherParentDirectories(ByVal path As String, Optional ByVal watcher As System.IO.FileSystemWatcher = Nothing) As String()
         Dim arr As New ArrayList
-        Dim rLength As Integer = -1
+        Dim rootLength As Integer = -1
         If watcher IsNot Nothing AndAlso path.StartsWith(watcher.Path, True, Nothing) Then
-            rLength = watcher.Path.Length
+            rootLength = watcher.Path.Length
         Else
             Dim lowerPath As String = path.ToLower()
             For Each key As String In WatchersByPath.Keys
                 If MyPath.Contains(key, lowerPath) Then
-                    rLength = key.Length
+                    rootLength = key.Length
                     Exit For
                 End If
             Next
         End If
-        If rLength <> -1 Then
-            Dim parentPath As String = path.Substring(0, rLength)
+        If rootLength <> -1 Then
+            Dim parentPath As String = path.Substring(0, rootLength)
             arr.Add(parentPath)
             ' Below a root such as c:\ the child path starts without a separator. The Trim drops
             ' the one that starts it elsewhere, and TrimEnd the one that ends the root.
-            Dim childPath As String = path.Substring(rLength)
+            Dim childPath As String = path.Substring(rootLength)
             Dim childNames As String() = childPath.Trim(MyPath.Sep).Split(MyPath.Sep)
             Dim index As Integer
             For index = 0 To childNames.Length - 2

@@ -18,9 +18,9 @@ Namespace HTTPServer
             ' ReadToEnd comes first because a StreamReader settles CurrentEncoding, from a byte
             ' order mark if present, only once it has read. CreateSegments encodes literal text
             ' with Encoding, so Encoding must be set before it runs.
-            Dim S As String = reader.ReadToEnd
+            Dim text As String = reader.ReadToEnd
             Me.Encoding = reader.CurrentEncoding
-            Me.Segments = CreateSegments(S)
+            Me.Segments = CreateSegments(text)
         End Sub
 
         ''' <summary>
@@ -46,10 +46,10 @@ Namespace HTTPServer
                 Dim p2 As Integer = Text.IndexOf(END_COMMENT, p + START_COMMENT.Length)
                 If p2 <> -1 Then
                     p2 += END_COMMENT.Length
-                    Dim S As String = Text.Substring(p, p2 - p)
+                    Dim comment As String = Text.Substring(p, p2 - p)
                     ' Only a comment whose whole text is one of these markers becomes a segment;
                     ' spacing inside the comment must match exactly.
-                    Select Case S
+                    Select Case comment
                         Case "<!--CHARSET-->"
                             Segment = New ViewerSegment(ViewerSegment.SegmentType.CHARSET)
                         Case "<!--TITLE-->"
@@ -248,9 +248,9 @@ Namespace HTTPServer
         Private Function CreateSubSegmentsText(Text As String, searchEnd As String, ByRef p2 As Integer) As String
             Dim p1 As Integer = Text.IndexOf(searchEnd, p2)
             If p1 = -1 Then Return Nothing
-            Dim S As String = Text.Substring(p2, p1 - p2)
+            Dim textBetween As String = Text.Substring(p2, p1 - p2)
             p2 = p1 + searchEnd.Length
-            Return S
+            Return textBetween
         End Function
 
         Public Function ContainsType(iType As ViewerSegment.SegmentType) As Boolean

@@ -37,24 +37,24 @@ Namespace HTTPServer
         End Sub
 
         Public Function Write(context As ServerContext, Optional ByVal ViewerFilePath As System.IO.FileInfo = Nothing) As Boolean
-            Dim Mobile As Boolean = False
-            Dim S = If(context.Req.UserAgent, "").ToLower
+            Dim isMobile As Boolean = False
+            Dim userAgent As String = If(context.Req.UserAgent, "").ToLower
             ' The agent is lowercased; Server.Run lowercases the entries. A request without one
             ' gets the desktop page.
-            For Each t As String In Server.MobileUserAgents
-                If S.IndexOf(t) <> -1 Then Mobile = True : Exit For
+            For Each mobileAgent As String In Server.MobileUserAgents
+                If userAgent.IndexOf(mobileAgent) <> -1 Then isMobile = True : Exit For
             Next
 
             If ViewerFilePath Is Nothing Then
-                Dim Viewer As Viewer = GetViewer(context.FullName, Mobile)
-                Dim VW As New ViewerWriterItem(Server, context, Viewer)
-                Return VW.Write(context.FullName)
+                Dim Viewer As Viewer = GetViewer(context.FullName, isMobile)
+                Dim writerItem As New ViewerWriterItem(Server, context, Viewer)
+                Return writerItem.Write(context.FullName)
             Else
-                Dim Viewer As Viewer = GetViewerByViewPath(ViewerFilePath.FullName, Mobile)
-                Dim VW As New ViewerWriterItem(Server, context, Viewer)
+                Dim Viewer As Viewer = GetViewerByViewPath(ViewerFilePath.FullName, isMobile)
+                Dim writerItem As New ViewerWriterItem(Server, context, Viewer)
                 ' With an explicit viewer file, the listing is written for the folder that holds
                 ' it.
-                Return VW.Write(ViewerFilePath.DirectoryName)
+                Return writerItem.Write(ViewerFilePath.DirectoryName)
             End If
         End Function
 
@@ -104,17 +104,17 @@ Namespace HTTPServer
         End Function
 
         Protected Function GetViewerByViewPath(viewPath As String, isMobile As Boolean) As Viewer
-            Dim VP As Viewer = Nothing
+            Dim viewer As Viewer = Nothing
             If viewPath IsNot Nothing Then
                 Try
                     Dim key As String = viewPath.ToLower
 
-                    VP = CType(ViewersCache.Item(key, True), Viewer)
-                    If VP Is Nothing Then
+                    viewer = CType(ViewersCache.Item(key, True), Viewer)
+                    If viewer Is Nothing Then
                         Using reader As New System.IO.StreamReader(viewPath)
                             If reader IsNot Nothing Then
-                                VP = New Viewer(reader)
-                                ViewersCache.Item(key, False) = VP
+                                viewer = New Viewer(reader)
+                                ViewersCache.Item(key, False) = viewer
                             End If
                         End Using
                     End If
@@ -123,29 +123,29 @@ Namespace HTTPServer
                 End Try
             End If
 
-            ' VP is Nothing here when viewPath was Nothing or any step above threw. Failures are
+            ' viewer is Nothing here when viewPath was Nothing or any step above threw. Failures are
             ' not cached, so the file is read again next time.
-            If VP Is Nothing Then
+            If viewer Is Nothing Then
                 If isMobile Then
-                    VP = DefaultViewerM
+                    viewer = DefaultViewerM
                 Else
-                    VP = DefaultViewer
+                    viewer = DefaultViewer
                 End If
             End If
 
-            Return VP
+            Return viewer
         End Function
 
         Protected Function GetViewerPath(folderPath As String, ignoreRange As Conf.ViewerSetting.Ranges, isMobile As Boolean) As String
-            Dim V2 As Conf.ViewerSetting
+            Dim setting As Conf.ViewerSetting
 
-            V2 = CType(ViewerSettings.Item(folderPath.ToLower), Conf.ViewerSetting)
-            If V2 IsNot Nothing Then
-                If V2.Range <> ignoreRange Then
+            setting = CType(ViewerSettings.Item(folderPath.ToLower), Conf.ViewerSetting)
+            If setting IsNot Nothing Then
+                If setting.Range <> ignoreRange Then
                     If isMobile Then
-                        Return V2.ViewerPathM
+                        Return setting.ViewerPathM
                     Else
-                        Return V2.ViewerPath
+                        Return setting.ViewerPath
                     End If
                 End If
             End If

@@ -88,15 +88,15 @@ Namespace HTTPServer
                 ' The parents exclude the current folder. For SubPath "A\B\C" (separator
                 ' MyPath.Sep) the loop adds FolderPath\A and FolderPath\A\B. A single segment adds
                 ' no folder entries.
-                Dim pathes() As String = Context.SubPath.Split(New Char() {MyPath.Sep}, StringSplitOptions.RemoveEmptyEntries)
-                If pathes.Count >= 2 Then
+                Dim folderNames() As String = Context.SubPath.Split(New Char() {MyPath.Sep}, StringSplitOptions.RemoveEmptyEntries)
+                If folderNames.Count >= 2 Then
                   Dim i As Integer = 0
-                  Dim plast As String = Context.Library.FolderPath & MyPath.Sep & pathes(0)
+                  Dim parentPath As String = Context.Library.FolderPath & MyPath.Sep & folderNames(0)
                   While True
-                    list.Add(Server.Files.CreateDirPath(Context.Library, plast))
+                    list.Add(Server.Files.CreateDirPath(Context.Library, parentPath))
                     i += 1
-                    If i >= (pathes.Count - 1) Then Exit While
-                    plast &= MyPath.Sep & pathes(i)
+                    If i >= (folderNames.Count - 1) Then Exit While
+                    parentPath &= MyPath.Sep & folderNames(i)
                   End While
                 End If
               End If
