@@ -64,7 +64,7 @@ Public Class frmConfig
         chkBasicAuthentication.Checked = Config.EnableBasicAuthentication
         ' Called directly because setting Checked to the value it already holds raises no
         ' CheckedChanged, and the grid's visibility would then not match the setting.
-        chkEnableBasicAuthentication_CheckedChanged(chkBasicAuthentication, EventArgs.Empty)
+        chkBasicAuthentication_CheckedChanged(chkBasicAuthentication, EventArgs.Empty)
 
         For Each u As HTTPServer.Conf.User In Config.Users
             tbUsers.Rows.Add(u.ID, u.Pass)
@@ -83,7 +83,7 @@ Public Class frmConfig
 
 #Region "Form Events"
 
-    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmConfig_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Config.Exp is held as ticks. Once the current time passes it, the detail settings button
         ' is disabled.
         lblExpires.Text = New Date(Config.Exp).ToString
@@ -99,7 +99,7 @@ Public Class frmConfig
         Timer1.Start()
     End Sub
 
-    Private Sub frmMain_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub frmConfig_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         ' 設定を閉じた場合、データをコンフィグに流し込んでコンフィグファイルに書き込む。
         MergeToConfig()
     End Sub
@@ -263,7 +263,7 @@ Public Class frmConfig
 
 #Region "btnShowDetail Events"
 
-    Private Sub btnDetail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowDetail.Click
+    Private Sub btnShowDetail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowDetail.Click
         ' Pending edits are merged first so the detail dialog works on the current folder and user
         ' lists. After it closes, IsChanged is raised only if that dialog reports a change.
         MergeToConfig()
@@ -279,7 +279,7 @@ Public Class frmConfig
 
 #Region "btnLib* Events"
 
-    Private Sub btnFolderAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLibraryAdd.Click
+    Private Sub btnLibraryAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLibraryAdd.Click
         If FolderBrowserDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim folder As New System.IO.DirectoryInfo(FolderBrowserDialog1.SelectedPath)
             ' ライブラリフォルダにiを含めないでください。
@@ -303,7 +303,7 @@ Public Class frmConfig
         End If
     End Sub
 
-    Private Sub btnFolderRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLibraryRemove.Click
+    Private Sub btnLibraryRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLibraryRemove.Click
         If lstLibrary.SelectedIndex <> -1 Then
             Dim i As Integer = lstLibrary.SelectedIndex
             lstLibrary.Items.RemoveAt(i)
@@ -320,7 +320,7 @@ Public Class frmConfig
         End If
     End Sub
 
-    Private Sub lstFolder_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles lstLibrary.DrawItem
+    Private Sub lstLibrary_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles lstLibrary.DrawItem
         If e.Index <> -1 Then
             Dim strCurrent As String = lstLibrary.Items.Item(e.Index).ToString
             Dim objBrush As New SolidBrush(e.ForeColor)
@@ -366,7 +366,7 @@ Public Class frmConfig
 
 #Region "viewUsers Events"
 
-    Private Sub chkEnableBasicAuthentication_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkBasicAuthentication.CheckedChanged
+    Private Sub chkBasicAuthentication_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkBasicAuthentication.CheckedChanged
         viewUsers.Enabled = chkBasicAuthentication.Checked
         viewUsers.Visible = chkBasicAuthentication.Checked
         IsChanged = True
