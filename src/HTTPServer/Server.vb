@@ -69,20 +69,20 @@ Partial Public Class Server
                                              INSTANCE_KEY_SkipTime)
   Public InstanceKeyRandom As New Random
   Public Function CreateInstanceKey() As String
-  Dim str As String
+  Dim key As String
   Dim bytes(3) As Byte
     Using rng As New System.Security.Cryptography.RNGCryptoServiceProvider
       Do
         rng.GetBytes(bytes)
         ' Clearing the sign bit keeps the key non-negative, so it is 1 to 8 hex digits; bytes FF
         ' FF FF FF give -1, which becomes 2147483647, written as "7fffffff".
-        str = (BitConverter.ToInt32(bytes, 0) And Integer.MaxValue).ToString("x")
+        key = (BitConverter.ToInt32(bytes, 0) And Integer.MaxValue).ToString("x")
         ' This only retries until the key is not already in InstanceKeys; the key is not stored
         ' here, so the caller has to add it.
-        If Not InstanceKeys.ContainsKey(str) Then Exit Do
+        If Not InstanceKeys.ContainsKey(key) Then Exit Do
       Loop
     End Using
-    Return str
+    Return key
   End Function
   Public Const COOKIE_INSTANCE_KEY As String = "LOGIN_INSTANCE_KEY"
   '設定、コンストラクタ

@@ -88,8 +88,8 @@ Namespace HTTPServer
                                 ' Each pass cuts back to the text before the previous separator; a
                                 ' prefix of length zero is never tried here.
                                 If index <= 0 Then Exit Do
-                                Dim parent2 As String = parent.Substring(0, index)
-                                viewPath = GetViewerPath(parent2, Conf.ViewerSetting.Ranges.This, isMobile)
+                                Dim ancestor As String = parent.Substring(0, index)
+                                viewPath = GetViewerPath(ancestor, Conf.ViewerSetting.Ranges.This, isMobile)
                                 If viewPath IsNot Nothing Then Exit Do
                             Loop
                         End If
