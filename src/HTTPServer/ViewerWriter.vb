@@ -123,8 +123,8 @@ Namespace HTTPServer
                 End Try
             End If
 
-            ' viewer is Nothing here when viewPath was Nothing or any step above threw. Failures are
-            ' not cached, so the file is read again next time.
+            ' viewer is Nothing here when viewPath was Nothing or any step above threw. Failures
+            ' are not cached, so the file is read again next time.
             If viewer Is Nothing Then
                 If isMobile Then
                     viewer = DefaultViewerM
